@@ -1,0 +1,310 @@
+Partial Public Class PayForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ckBonus As System.Windows.Forms.CheckBox
+    Friend WithEvents DTPFrom As System.Windows.Forms.DateTimePicker
+    Friend WithEvents DTPTo As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents cmdRefresh As System.Windows.Forms.Button
+    Friend WithEvents cmdPrintPreview As System.Windows.Forms.Button
+    Friend WithEvents FrmPrintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents TotalsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PayReportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents YearReportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmdstealth As System.Windows.Forms.Button
+    Friend WithEvents TSDeletePayPeriod As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSLockPayPeriod As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSUpdatePayPeriod As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TSRefreshList As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents lblOverTime As System.Windows.Forms.Label
+    Friend WithEvents txtOverTime As System.Windows.Forms.TextBox
+    Friend WithEvents lblFrom As System.Windows.Forms.Label
+    Friend WithEvents txtCheckNumber As System.Windows.Forms.TextBox
+    Friend WithEvents lblChkNumber As System.Windows.Forms.Label
+    Friend WithEvents PivacyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LimitedToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StealthToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmdLimited As System.Windows.Forms.Button
+    Friend WithEvents CompletedPayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents DG1 As System.Windows.Forms.DataGridView
+    Friend WithEvents completedList As System.Windows.Forms.ListBox
+    Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AboutToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+
+    ''' <summary>
+    ''' This loads employees and settings, fills the rate and leave boxes, sets the default pay
+    ''' dates and shows the trial notice.
+    ''' </summary>
+    Private Sub Form1_Load(sender As Object, e As EventArgs)
+        Dim getData As New SQLControl2
+        Dim rates As New SQLControl2
+        Dim i As Integer
+        _showPayHx = False
+        If getData.HasConnection() Then
+            getData.getRecord("SELECT * FROM Employee")
+            rates.getRates("SELECT stateRate, ssTaxRate,medicareRate,insuranceAllowance,fullTimeHours,mayAccumSick, mayAccumVacation,license,compTime,endDate FROM mySettings")
+            lblOverTime.Text = "Over " & _fullTimeHours & " hrs"
+            If getData.SQLDataSet.Tables.Count > 0 Then
+                DG1.DataSource = getData.SQLDataSet.Tables(0)
+
+            End If
+        End If
+
+        ' This needs at least 18 grid columns. With fewer, the index throws, and nothing here
+        ' catches it. Only columns 0, 1, 2, 4, 10 and 13 are shown again below.
+        For i = 0 To 17 Step 1
+            DG1.Columns(i).Visible = False
+
+        Next i
+
+        getData.doCalculations()
+
+        DG1.Columns(0).Visible = True
+        DG1.Columns(1).Visible = True
+        DG1.Columns(2).Visible = True
+        DG1.Columns(4).Visible = True
+        DG1.Columns(10).Visible = True
+        DG1.Columns(13).Visible = True
+
+        txtSocialSecurityRate.Text = _ssRate
+        txtMedicareRate.Text = ""
+        txtInsurance.Text = _insuranceAllowed
+        txtMedicareRate.Text = _medicareRate
+        txtVacationAvailable.Text = _vacationDays
+        txtSickAvailable.Text = _sickDays
+        txtSickUsed.Text = _sickYear
+        txtVacationUsed.Text = _vacationYear
+        makeMyDates()
+        ' For example, an _endDate of the 20th gives a From date of the 9th.
+        DTPFrom.Value = _endDate.AddDays(-11)
+        DTPTo.Value = DTP1.Value.AddDays(-3)
+        _lastDate = DTPTo.Value
+
+        Dim myDays As Single
+        Dim trialSpan As TimeSpan
+        'Check to see if this is a Trial version after 90 Trial days.
+        If _licenseKey = "Free Trial" Then
+            ' This counts whole days since installation. From day 91 on, the picture is shown. The
+            ' check runs only when the key is exactly "Free Trial".
+            trialSpan = Today.Date - _instDate
+            myDays = CSng(trialSpan.TotalDays)
+            If myDays > 90 Then
+                PictureBox1.Visible = True
+
+            End If
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' This works out gross, overtime, deductions and net pay from the text boxes. CDbl throws if
+    ''' any box used here is not numeric.
+    ''' </summary>
+    Private Sub btnCalculate_Click(sender As Object, e As EventArgs)
+        'Check for overtime logic
+        '----------------------------------------------------------------------
+        If txtOverTime.Text = "0" Then
+            _OTPay = 0
+        Else
+            _OTPay = CDbl(txtOverTime.Text) * 1.5
+            _OTPay = _OTPay * CDbl(txtHourlyRate.Text)
+        End If
+        '------------------------------------------------------------------------
+
+        If (txtHoursWorked.Text) = vbNullString Then
+            Return
+        End If
+        _grossPay = (CDbl(txtHoursWorked.Text) * CDbl(txtHourlyRate.Text))
+        _grossPay = _grossPay + _OTPay
+        txtGrossPay.Text = _grossPay
+
+        If txtStateRate.Text = "0" Then
+            txtState.Text = "0"
+        Else
+            _stateTax = CDbl(txtStateRate.Text) * CDbl(txtGrossPay.Text)
+            txtStateTax.Text = String.Format("{0:n2}", _stateTax)
+            ' Reading back the n2 text keeps the stored tax equal to the shown two-decimal value,
+            ' e.g. 0.05 * 1234.56 = 61.728 is shown and kept as 61.73.
+            _stateTax = CDec(txtStateTax.Text)
+        End If
+
+        _medicare = CDbl(txtMedicareRate.Text) * CDbl(txtGrossPay.Text)
+        txtMedicare.Text = String.Format("{0:n2}", _medicare)
+        _medicare = CDec(txtMedicare.Text)
+
+        _ssTax = CDbl(txtSocialSecurityRate.Text) * CDbl(txtGrossPay.Text)
+        txtSocialSecurityTax.Text = String.Format("{0:n2}", _ssTax)
+        _ssTax = CDec(txtSocialSecurityTax.Text)
+
+        If txtWitholdingRate.Text = "0" Then
+            _witholdingTax = CDec(String.Format("{0:n2}", txtWitholdingTax.Text))
+        Else
+            _witholdingTax = CDec(txtWitholdingTax.Text)
+            _witholdingTax = CDec(String.Format("{0:n2}", _witholdingTax))
+        End If
+        If txtInsurance.Text = vbNullString Then
+            txtInsurance.Text = 0
+        End If
+
+        _insurance = CDec(txtInsurance.Text)
+
+        ' Net pay is gross minus these four deductions plus the insurance allowance, e.g. 1000 -
+        ' 150 + 25 = 875.
+        _netDeductions = _stateTax + _medicare + _witholdingTax + _ssTax
+        lblTotalDeductions.Text = _netDeductions
+        _netPay = _grossPay - _netDeductions
+        _netPay = _netPay + CDbl(txtInsurance.Text)
+        txtNetPay.Text = _netPay
+        ' Saving is enabled only by a calculation and turned off again after each save, so each
+        ' calculation allows one save.
+        cmdSavePeriod.Enabled = True
+
+    End Sub
+
+    Public Sub RefreshDG1()
+        Try
+            Dim getData As New SQLControl2
+            Dim i As Integer
+            If getData.HasConnection() Then
+                getData.getRecord("SELECT * FROM Employee")
+                If getData.SQLDataSet.Tables.Count > 0 Then
+                    DG1.DataSource = getData.SQLDataSet.Tables(0)
+
+                End If
+            End If
+            ' A short column set or a failed load is swallowed by the Catch, and the flags after
+            ' the Try are still reset.
+            For i = 0 To 17 Step 1
+                DG1.Columns(i).Visible = False
+            Next i
+            DG1.Columns(0).Visible = True
+            DG1.Columns(1).Visible = True
+            DG1.Columns(2).Visible = True
+            DG1.Columns(4).Visible = True
+            DG1.Columns(10).Visible = True
+            DG1.Columns(13).Visible = True
+
+        Catch ex As Exception
+
+        End Try
+        _showPayHx = False
+        lblFrom.Visible = False
+        TSDeleteEmployee.Enabled = True
+        TSUpdateEmployee.Enabled = True
+        TSNewEmplyee.Enabled = False
+
+    End Sub
+
+    Public Sub saveRec()
+        On Error Resume Next
+        Dim dt As Date
+        Dim d As Date = Date.Today()
+
+        dt = d.ToShortDateString
+
+    End Sub
+
+    ''' <summary>
+    ''' This stores the shown figures as a new pay period, updates the last pay period and lists the
+    ''' employee as completed.
+    ''' </summary>
+    Private Sub cmdSavePeriod_Click(sender As Object, e As EventArgs)
+        Dim sd As New SQLControl2
+        If ckLockRecord.Checked = True Then
+            lblLockRecord.Text = 1
+            _lockRecord = 1
+        Else
+            lblLockRecord.Text = 0
+            _lockRecord = 0
+        End If
+        If ckBonus.Checked = True Then
+            _isBonus = 1
+        Else
+            _isBonus = 0
+        End If
+        Try
+            sd.getMaxPayID()
+            ' The new period id is one more than _payID after getMaxPayID runs.
+            _payID = _payID + 1
+            _medicare = Convert.ToDecimal(txtMedicare.Text)
+            _hoursWorked = Convert.ToDecimal(txtHoursWorked.Text)
+            _stateTax = Convert.ToDecimal(txtStateTax.Text)
+            _witholdingTax = Convert.ToDecimal(txtWitholdingTax.Text)
+            _ssTax = Convert.ToDecimal(txtSocialSecurityTax.Text)
+            _insurance = Convert.ToDecimal(txtInsurance.Text)
+            _vacationUsed = Convert.ToDecimal(txtVacationPeriod.Text)
+            _sickUsed = Convert.ToDecimal(txtSickPeriod.Text)
+            _netPay = Convert.ToDecimal(txtNetPay.Text)
+            _grossPay = Convert.ToDecimal(txtGrossPay.Text)
+            _hourlyRate = Convert.ToDecimal(txtHourlyRate.Text)
+            _zipCode = Convert.ToDecimal(txtZIP.Text)
+            _vacationDays = Convert.ToDecimal(txtVacationAvailable.Text)
+            _sickDays = Convert.ToDecimal(txtSickAvailable.Text)
+            _endDate = DTP2.Value
+            If txtCheckNumber.Text = vbNullString Then
+                ' An empty check number is stored as "NONE".
+                txtCheckNumber.Text = "NONE"
+            End If
+            _checkNumber = txtCheckNumber.Text
+
+        Catch
+
+        End Try
+        ' A failed conversion in the Try above skips the assignments after it, and those fields
+        ' keep their earlier values when AddPayPeriod runs. The dates are set out here, so they
+        ' are always current.
+        _fromDate = DTP1.Value
+        _toDate = DTP2.Value
+
+        'Sent data to database
+        sd.AddPayPeriod(_payID, lblEmployeeID.Text, _fromDate, _toDate, _hoursWorked, _stateTax, _witholdingTax, _ssTax, _insurance, _vacationUsed, _sickUsed, _netPay, _grossPay, _medicare, _lockRecord, _hourlyRate, _isBonus, _OTPay, _checkNumber)
+        sd.UpdateLastPayPeriod(_endDate)
+        ' The list records who has been paid in this session.
+        completedList.Items.Add(_employeeID & " " & _firstName & " " & _lastName)
+        cmdSavePeriod.Enabled = False
+
+    End Sub
+
+    Private Sub txtFind_TextChanged(sender As Object, e As EventArgs)
+        Try
+            Dim lastName As String
+            Dim getData As New SQLControl2
+            lastName = txtFind.Text
+            If getData.HasConnection() Then
+                ' Doubling single quotes keeps a quote in the name inside the SQL string literal.
+                ' Empty text gives '%%', which matches every employee.
+                getData.getRecord("SELECT * FROM Employee WHERE lastName LIKE '%" & lastName.Replace("'", "''") & "%'")
+                If getData.SQLDataSet.Tables.Count > 0 Then
+                    DG1.DataSource = getData.SQLDataSet.Tables(0)
+
+                End If
+            End If
+        Catch ex As Exception
+            MsgBox("No employee found with this last name. Please check your spelling or choose another name.")
+        Finally
+
+
+        End Try
+    End Sub
+    Private Sub txtHoursWorked_TextChanged(sender As Object, e As EventArgs)
+
+        Try
+            ' This is a live gross figure without overtime. Non-numeric input leaves the previous
+            ' text in place.
+            txtGrossPay.Text = CDbl(txtHoursWorked.Text) * CDbl(txtHourlyRate.Text)
+        Catch ex As Exception
+
+        Finally
+
+        End Try
+    End Sub
+
+
+End Class
