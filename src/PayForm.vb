@@ -42,7 +42,7 @@ Partial Public Class PayForm
     ''' This loads employees and settings, fills the rate and leave boxes, sets the default pay
     ''' dates and shows the trial notice.
     ''' </summary>
-    Private Sub Form1_Load(sender As Object, e As EventArgs)
+    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim getData As New SQLControl2
         Dim rates As New SQLControl2
         Dim i As Integer
@@ -107,7 +107,7 @@ Partial Public Class PayForm
     ''' This works out gross, overtime, deductions and net pay from the text boxes. CDbl throws if
     ''' any box used here is not numeric.
     ''' </summary>
-    Private Sub btnCalculate_Click(sender As Object, e As EventArgs)
+    Private Sub btnCalculate_Click(sender As Object, e As EventArgs) Handles btnCalculate.Click
         'Check for overtime logic
         '----------------------------------------------------------------------
         If txtOverTime.Text = "0" Then
@@ -126,7 +126,8 @@ Partial Public Class PayForm
         txtGrossPay.Text = _grossPay
 
         If txtStateRate.Text = "0" Then
-            txtState.Text = "0"
+            txtStateTax.Text = "0"
+            _stateTax = 0
         Else
             _stateTax = CDbl(txtStateRate.Text) * CDbl(txtGrossPay.Text)
             txtStateTax.Text = String.Format("{0:n2}", _stateTax)
@@ -168,7 +169,7 @@ Partial Public Class PayForm
 
     End Sub
 
-    Public Sub RefreshDG1()
+    Public Sub RefreshDG1() Handles TSRefreshList.Click, cmdRefresh.Click
         Try
             Dim getData As New SQLControl2
             Dim i As Integer
@@ -215,7 +216,7 @@ Partial Public Class PayForm
     ''' This stores the shown figures as a new pay period, updates the last pay period and lists the
     ''' employee as completed.
     ''' </summary>
-    Private Sub cmdSavePeriod_Click(sender As Object, e As EventArgs)
+    Private Sub cmdSavePeriod_Click(sender As Object, e As EventArgs) Handles cmdSavePeriod.Click
         Dim sd As New SQLControl2
         If ckLockRecord.Checked = True Then
             lblLockRecord.Text = 1
@@ -272,7 +273,7 @@ Partial Public Class PayForm
 
     End Sub
 
-    Private Sub txtFind_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtFind_TextChanged(sender As Object, e As EventArgs) Handles txtFind.TextChanged
         Try
             Dim lastName As String
             Dim getData As New SQLControl2
@@ -293,7 +294,7 @@ Partial Public Class PayForm
 
         End Try
     End Sub
-    Private Sub txtHoursWorked_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtHoursWorked_TextChanged(sender As Object, e As EventArgs) Handles txtHoursWorked.TextChanged
 
         Try
             ' This is a live gross figure without overtime. Non-numeric input leaves the previous
@@ -306,5 +307,37 @@ Partial Public Class PayForm
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' The next pay period starts the day after the last one ended and lasts two weeks.
+    ''' </summary>
+    Private Sub makeMyDates()
+        DTP1.Value = _endDate.AddDays(1)
+        DTP2.Value = DTP1.Value.AddDays(13)
+    End Sub
+
+    ''' <summary>
+    ''' This fills the pay boxes from the employee in the grid's current row.
+    ''' </summary>
+    Private Sub DG1_CurrentCellChanged(sender As Object, e As EventArgs) Handles DG1.CurrentCellChanged
+        If _showPayHx OrElse DG1.CurrentRow Is Nothing OrElse Not IsNumeric(DG1.CurrentRow.Cells(0).Value) Then Return
+        Dim r = DG1.CurrentRow.Cells
+        Dim sd As New SQLControl2
+        _employeeID = r(0).Value
+        _firstName = r(1).Value & ""
+        _lastName = r(2).Value & ""
+        lblEmployeeID.Text = _employeeID
+        txtHourlyRate.Text = r(10).Value & ""
+        txtZIP.Text = r(7).Value & ""
+        txtWitholdingRate.Text = r(11).Value & ""
+        txtWitholdingTax.Text = r(12).Value & ""
+        txtStateRate.Text = _stateRate
+        txtOverTime.Text = "0"
+        sd.doCalculations()
+        txtVacationAvailable.Text = _vacationDays
+        txtSickAvailable.Text = _sickDays
+        txtSickUsed.Text = _sickYear
+        txtVacationUsed.Text = _vacationYear
+    End Sub
 
 End Class

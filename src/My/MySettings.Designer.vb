@@ -47,7 +47,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=|DataDirectory|\Payplan.accdb")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Server=localhost;Database=payplan;User ID=payroll;Password=payroll")>  _
         Public ReadOnly Property PayplanConnectionString() As String
             Get
                 Return CType(Me("PayplanConnectionString"),String)
