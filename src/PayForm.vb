@@ -340,4 +340,75 @@ Partial Public Class PayForm
         txtVacationUsed.Text = _vacationYear
     End Sub
 
+    ''' <summary>
+    ''' This shows the rows of a pay-period query in DG1 in place of the employees.
+    ''' </summary>
+    Private Sub ShowPayHx(title As String, query As String, ParamArray values() As Object)
+        Dim getData As New SQLControl2
+        getData.getRecord(query, values)
+        _showPayHx = True
+        DG1.DataSource = getData.SQLDataSet.Tables(0)
+        lblFrom.Text = title
+        lblFrom.Visible = True
+        TSDeleteEmployee.Enabled = False
+        TSUpdateEmployee.Enabled = False
+    End Sub
+
+    Private Sub PayReportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PayReportToolStripMenuItem.Click, completedList.Click
+        Dim query = "SELECT PayPeriod.*, firstName, lastName FROM PayPeriod JOIN Employee USING (employeeID) WHERE "
+        If sender Is completedList Then
+            ShowPayHx("Pay periods of " & completedList.Text, query & "employeeID = @p0", Val(completedList.Text))
+        Else
+            ShowPayHx("Pay periods from " & DTPFrom.Value.ToShortDateString & " to " & DTPTo.Value.ToShortDateString, query & "fromDate >= @p0 AND toDate <= @p1", DTPFrom.Value.Date, DTPTo.Value.Date)
+        End If
+    End Sub
+
+    Private Sub TotalsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TotalsToolStripMenuItem.Click, YearReportToolStripMenuItem.Click
+        Dim fromDate = DTPFrom.Value.Date
+        Dim toDate = DTPTo.Value.Date
+        If sender Is YearReportToolStripMenuItem Then
+            fromDate = New Date(toDate.Year, 1, 1)
+            toDate = New Date(toDate.Year, 12, 31)
+        End If
+        ShowPayHx("Totals from " & fromDate.ToShortDateString & " to " & toDate.ToShortDateString, "SELECT employeeID, firstName, lastName," &
+            " SUM(hoursWorked) AS hours, SUM(grossPay) AS gross, SUM(stateTax) AS state, SUM(PayPeriod.witholdingTax) AS witholding, SUM(ssTax) AS socialSecurity," &
+            " SUM(medicare) AS medicare, SUM(insurance) AS insurance, SUM(netPay) AS net FROM PayPeriod JOIN Employee USING (employeeID)" &
+            " WHERE fromDate >= @p0 AND toDate <= @p1 GROUP BY employeeID, firstName, lastName", fromDate, toDate)
+    End Sub
+
+    ''' <summary>
+    ''' This stores the edits made in DG1, new rows included. A locked pay period keeps its stored values.
+    ''' </summary>
+    Private Sub TSUpdatePayPeriod_Click(sender As Object, e As EventArgs) Handles TSUpdatePayPeriod.Click, TSUpdateEmployee.Click
+        Dim table As DataTable = DG1.DataSource
+        Dim sd As New SQLControl2
+        DG1.EndEdit()
+        BindingContext(table).EndCurrentEdit()
+        If _showPayHx Then
+            For Each r In table.Select("lockRecord = 1", "", DataViewRowState.ModifiedOriginal)
+                r.RejectChanges()
+            Next
+        End If
+        sd.SaveTable(table, If(_showPayHx, "PayPeriod", "Employee"))
+    End Sub
+
+    Private Sub TSDeletePayPeriod_Click(sender As Object, e As EventArgs) Handles TSDeletePayPeriod.Click, TSDeleteEmployee.Click
+        Dim row As DataRow = DG1.CurrentRow.DataBoundItem.Row
+        Dim sd As New SQLControl2
+        If sender Is TSDeletePayPeriod AndAlso row!lockRecord = 1 Then
+            MsgBox("This pay period is locked and cannot be deleted.")
+        ElseIf MsgBox("Delete the selected record?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If sender Is TSDeletePayPeriod Then
+                sd.Execute("DELETE FROM PayPeriod WHERE payID = @p0", row!payID)
+            Else
+                sd.Execute("DELETE FROM Employee WHERE employeeID = @p0", row!employeeID)
+            End If
+            row.Table.Rows.Remove(row)
+        End If
+    End Sub
+
+    Private Sub CompletedPayToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CompletedPayToolStripMenuItem.Click
+        SplitContainer1.Panel2Collapsed = Not SplitContainer1.Panel2Collapsed
+    End Sub
+
 End Class

@@ -93,4 +93,86 @@ Public Class PayFormTests
         Assert.Equal({"Smith", "Jones"}, Shown(2))
         Assert.False(f.TSNewEmplyee.Enabled)
     End Sub
+
+    ' Closes the next dialog that opens, a message box say, with this result.
+    Private Sub Answer(result As DialogResult)
+        Dim t As New Timer With {.Interval = 300, .Enabled = True}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Application.OpenForms(Application.OpenForms.Count - 1).DialogResult = result
+                           End Sub
+    End Sub
+
+    ' Three pay periods: two in the range 11/22 to 12/5/2026, the second of them locked, and one in January.
+    Private Sub ShowPayReport()
+        sd.Execute("INSERT INTO PayPeriod (payID, employeeID, fromDate, toDate, grossPay, netPay, lockRecord) VALUES" &
+            " (1, 1, '2026-11-22', '2026-12-05', 1600, 100, 0), (2, 2, '2026-11-22', '2026-12-05', 1000, 200, 1), (3, 1, '2026-01-04', '2026-01-17', 200, 300, 0)")
+        f.DTPFrom.Value = #11/22/2026#
+        f.DTPTo.Value = #12/5/2026#
+        f.PayReportToolStripMenuItem.PerformClick()
+    End Sub
+
+    <Fact> Public Sub PayReportListsPeriodsInRange()
+        ShowPayReport()
+        Assert.Equal({1, 2}, Shown(0))
+        Assert.Equal("Jones", f.DG1.Rows(1).Cells("lastName").Value)
+        Assert.True(f.lblFrom.Visible)
+        Assert.False(f.TSUpdateEmployee.Enabled)
+    End Sub
+
+    <Fact> Public Sub UpdatePayPeriodKeepsLockedOnes()
+        ShowPayReport()
+        f.DG1.Rows(0).Cells("netPay").Value = 111
+        f.DG1.Rows(1).Cells("netPay").Value = 222
+        f.TSUpdatePayPeriod.PerformClick()
+        Assert.Equal("111.00", sd.Execute("SELECT netPay FROM PayPeriod WHERE payID = 1"))
+        Assert.Equal("200.00", sd.Execute("SELECT netPay FROM PayPeriod WHERE payID = 2"))
+    End Sub
+
+    <Fact> Public Sub DeletePayPeriodRefusesLockedOnes()
+        ShowPayReport()
+        f.DG1.CurrentCell = f.DG1.Rows(1).Cells(0)
+        Answer(DialogResult.OK)
+        f.TSDeletePayPeriod.PerformClick()
+        f.DG1.CurrentCell = f.DG1.Rows(0).Cells(0)
+        Answer(DialogResult.Yes)
+        f.TSDeletePayPeriod.PerformClick()
+        Assert.Equal("2,3", sd.Execute("SELECT GROUP_CONCAT(payID ORDER BY payID) FROM PayPeriod"))
+    End Sub
+
+    <Fact> Public Sub TotalsAndYearReportSumPerEmployee()
+        ShowPayReport()
+        f.TotalsToolStripMenuItem.PerformClick()
+        Assert.Equal({1600D, 1000D}, Shown(4))
+        f.YearReportToolStripMenuItem.PerformClick()
+        Assert.Equal({1800D, 1000D}, Shown(4))
+    End Sub
+
+    <Fact> Public Sub CompletedListHidesAndListsPeriods()
+        f.CompletedPayToolStripMenuItem.PerformClick()
+        Assert.True(f.SplitContainer1.Panel2Collapsed)
+        f.CompletedPayToolStripMenuItem.PerformClick()
+        ShowPayReport()
+        f.completedList.Items.Add("1 Ann Smith")
+        f.completedList.SelectedIndex = 0
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.completedList, {EventArgs.Empty})
+        Assert.Equal({1, 3}, Shown(0))
+    End Sub
+
+    <Fact> Public Sub UpdateEmployeeStoresNewAndChangedRows()
+        CType(f.DG1.DataSource, DataTable).Rows.Add(Nothing, "Cy", "Cole")
+        f.DG1.Rows(0).Cells(10).Value = 22
+        f.TSUpdateEmployee.PerformClick()
+        f.TSRefreshList.PerformClick()
+        Assert.Equal({"Smith", "Jones", "Cole"}, Shown(2))
+        Assert.Equal("22.00", f.DG1.Rows(0).Cells(10).Value)
+    End Sub
+
+    <Fact> Public Sub DeleteEmployeeAfterYes()
+        f.DG1.CurrentCell = f.DG1.Rows(1).Cells(1)
+        Answer(DialogResult.Yes)
+        f.TSDeleteEmployee.PerformClick()
+        Assert.Equal({"Smith"}, Shown(2))
+        Assert.Equal("1", sd.Execute("SELECT COUNT(*) FROM Employee"))
+    End Sub
 End Class
