@@ -6,35 +6,37 @@ Partial Public Class PayForm
     Friend WithEvents DTP1, DTP2 As New DateTimePicker
     Friend WithEvents btnCalculate, cmdSavePeriod As Button
     Friend WithEvents TSNewEmplyee, TSUpdateEmployee, TSDeleteEmployee As ToolStripMenuItem
+    Friend WithEvents PrintDocument1 As New PrintDocument
     Friend WithEvents pnlPay As New TableLayoutPanel With {.Dock = DockStyle.Right, .AutoSize = True, .ColumnCount = 4}
 
     Private Sub InitializeComponent()
         Text = "Payroll"
         ClientSize = New Size(1200, 680)
         ToolTip1 = New ToolTip
-        DG1 = New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
+        DG1 = New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = False}
         completedList = New ListBox With {.Dock = DockStyle.Fill}
         SplitContainer1 = New SplitContainer With {.Dock = DockStyle.Fill, .FixedPanel = FixedPanel.Panel2}
         SplitContainer1.Panel1.Controls.Add(DG1)
         SplitContainer1.Panel2.Controls.Add(completedList)
 
-        TSRefreshList = New ToolStripMenuItem("Refresh list")
-        FrmPrintToolStripMenuItem = New ToolStripMenuItem("Print form")
-        SettingsToolStripMenuItem = New ToolStripMenuItem("Settings")
-        TSNewEmplyee = New ToolStripMenuItem("New employee") With {.Enabled = False}
-        TSUpdateEmployee = New ToolStripMenuItem("Update employees")
-        TSDeleteEmployee = New ToolStripMenuItem("Delete employee")
-        TSUpdatePayPeriod = New ToolStripMenuItem("Update pay periods")
-        TSDeletePayPeriod = New ToolStripMenuItem("Delete pay period")
-        TSLockPayPeriod = New ToolStripMenuItem("Lock pay period")
-        CompletedPayToolStripMenuItem = New ToolStripMenuItem("Completed pay")
-        PayReportToolStripMenuItem = New ToolStripMenuItem("Pay report")
-        TotalsToolStripMenuItem = New ToolStripMenuItem("Totals")
-        YearReportToolStripMenuItem = New ToolStripMenuItem("Year report")
-        LimitedToolStripMenuItem = New ToolStripMenuItem("Limited")
-        StealthToolStripMenuItem = New ToolStripMenuItem("Stealth")
+        TSRefreshList = Item("Refresh list")
+        FrmPrintToolStripMenuItem = Item("Print form")
+        SettingsToolStripMenuItem = Item("Settings")
+        TSNewEmplyee = Item("New employee")
+        TSNewEmplyee.Enabled = False
+        TSUpdateEmployee = Item("Update employees")
+        TSDeleteEmployee = Item("Delete employee")
+        TSUpdatePayPeriod = Item("Update pay periods")
+        TSDeletePayPeriod = Item("Delete pay period")
+        TSLockPayPeriod = Item("Lock pay period")
+        CompletedPayToolStripMenuItem = Item("Completed pay")
+        PayReportToolStripMenuItem = Item("Pay report")
+        TotalsToolStripMenuItem = Item("Totals")
+        YearReportToolStripMenuItem = Item("Year report")
+        LimitedToolStripMenuItem = Item("Limited")
+        StealthToolStripMenuItem = Item("Stealth")
         PivacyToolStripMenuItem = New ToolStripMenuItem("Privacy", Nothing, LimitedToolStripMenuItem, StealthToolStripMenuItem)
-        AboutToolStripMenuItem1 = New ToolStripMenuItem("About")
+        AboutToolStripMenuItem1 = Item("About")
         AboutToolStripMenuItem = New ToolStripMenuItem("Help", Nothing, AboutToolStripMenuItem1)
         Dim menu As New MenuStrip
         menu.Items.AddRange({New ToolStripMenuItem("File", Nothing, TSRefreshList, FrmPrintToolStripMenuItem, SettingsToolStripMenuItem),
@@ -51,19 +53,19 @@ Partial Public Class PayForm
         lblOverTime = NewLabel("Overtime hours")
         lblChkNumber = NewLabel("Check number")
         lblFrom = NewLabel("")
-        lblFrom.Visible = False
         DTPFrom = New DateTimePicker
         DTPTo = New DateTimePicker
         For Each d In {DTPFrom, DTPTo, DTP1, DTP2}
             d.Format = DateTimePickerFormat.Short
             d.Width = 100
         Next
-        cmdRefresh = New Button With {.Text = "Refresh", .AutoSize = True}
-        cmdPrintPreview = New Button With {.Text = "Print preview", .AutoSize = True}
-        cmdLimited = New Button With {.Text = "Limited", .AutoSize = True}
-        cmdstealth = New Button With {.Text = "Stealth", .AutoSize = True}
-        btnCalculate = New Button With {.Text = "Calculate"}
-        cmdSavePeriod = New Button With {.Text = "Save period", .Enabled = False}
+        cmdRefresh = NewButton("Refresh")
+        cmdPrintPreview = NewButton("Print preview")
+        cmdLimited = NewButton("Limited")
+        cmdstealth = NewButton("Stealth")
+        btnCalculate = NewButton("Calculate")
+        cmdSavePeriod = NewButton("Save period")
+        cmdSavePeriod.Enabled = False
         ckBonus = New CheckBox With {.Text = "Bonus"}
         ckLockRecord.Text = "Lock record"
         txtCheckNumber = New TextBox
@@ -87,6 +89,14 @@ Partial Public Class PayForm
         Next
         Controls.AddRange({SplitContainer1, pnlPay, pnlTools, menu})
     End Sub
+
+    Private Function Item(text As String) As ToolStripMenuItem
+        Return New ToolStripMenuItem(text)
+    End Function
+
+    Private Function NewButton(text As String) As Button
+        Return New Button With {.Text = text, .AutoSize = True}
+    End Function
 
     Private Function NewLabel(text As String) As Label
         Return New Label With {.Text = text, .AutoSize = True, .Padding = New Padding(0, 6, 0, 0)}

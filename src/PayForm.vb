@@ -308,17 +308,13 @@ Partial Public Class PayForm
     End Sub
 
 
-    ''' <summary>
-    ''' The next pay period starts the day after the last one ended and lasts two weeks.
-    ''' </summary>
+    ''' <summary>The next pay period starts the day after the last one ended and lasts two weeks.</summary>
     Private Sub makeMyDates()
         DTP1.Value = _endDate.AddDays(1)
         DTP2.Value = DTP1.Value.AddDays(13)
     End Sub
 
-    ''' <summary>
-    ''' This fills the pay boxes from the employee in the grid's current row.
-    ''' </summary>
+    ''' <summary>This fills the pay boxes from the employee in the grid's current row.</summary>
     Private Sub DG1_CurrentCellChanged(sender As Object, e As EventArgs) Handles DG1.CurrentCellChanged
         If _showPayHx OrElse DG1.CurrentRow Is Nothing OrElse Not IsNumeric(DG1.CurrentRow.Cells(0).Value) Then Return
         Dim r = DG1.CurrentRow.Cells
@@ -340,9 +336,7 @@ Partial Public Class PayForm
         txtVacationUsed.Text = _vacationYear
     End Sub
 
-    ''' <summary>
-    ''' This shows the rows of a pay-period query in DG1 in place of the employees.
-    ''' </summary>
+    ''' <summary>This shows the rows of a pay-period query in DG1 in place of the employees.</summary>
     Private Sub ShowPayHx(title As String, query As String, ParamArray values() As Object)
         Dim getData As New SQLControl2
         getData.getRecord(query, values)
@@ -364,21 +358,15 @@ Partial Public Class PayForm
     End Sub
 
     Private Sub TotalsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TotalsToolStripMenuItem.Click, YearReportToolStripMenuItem.Click
-        Dim fromDate = DTPFrom.Value.Date
-        Dim toDate = DTPTo.Value.Date
-        If sender Is YearReportToolStripMenuItem Then
-            fromDate = New Date(toDate.Year, 1, 1)
-            toDate = New Date(toDate.Year, 12, 31)
-        End If
-        ShowPayHx("Totals from " & fromDate.ToShortDateString & " to " & toDate.ToShortDateString, "SELECT employeeID, firstName, lastName," &
-            " SUM(hoursWorked) AS hours, SUM(grossPay) AS gross, SUM(stateTax) AS state, SUM(PayPeriod.witholdingTax) AS witholding, SUM(ssTax) AS socialSecurity," &
-            " SUM(medicare) AS medicare, SUM(insurance) AS insurance, SUM(netPay) AS net FROM PayPeriod JOIN Employee USING (employeeID)" &
-            " WHERE fromDate >= @p0 AND toDate <= @p1 GROUP BY employeeID, firstName, lastName", fromDate, toDate)
+        Dim year = sender Is YearReportToolStripMenuItem
+        Dim fromDate = If(year, New Date(DTPTo.Value.Year, 1, 1), DTPFrom.Value.Date)
+        Dim toDate = If(year, New Date(DTPTo.Value.Year, 12, 31), DTPTo.Value.Date)
+        ShowPayHx("Totals from " & fromDate.ToShortDateString & " to " & toDate.ToShortDateString, "SELECT employeeID, firstName, lastName, SUM(hoursWorked)," &
+            " SUM(grossPay), SUM(stateTax), SUM(PayPeriod.witholdingTax), SUM(ssTax), SUM(medicare), SUM(insurance), SUM(netPay) FROM PayPeriod" &
+            " JOIN Employee USING (employeeID) WHERE fromDate >= @p0 AND toDate <= @p1 GROUP BY employeeID", fromDate, toDate)
     End Sub
 
-    ''' <summary>
-    ''' This stores the edits made in DG1, new rows included. A locked pay period keeps its stored values.
-    ''' </summary>
+    ''' <summary>This stores the edits made in DG1; a locked pay period keeps its stored values.</summary>
     Private Sub TSUpdatePayPeriod_Click(sender As Object, e As EventArgs) Handles TSUpdatePayPeriod.Click, TSUpdateEmployee.Click
         Dim table As DataTable = DG1.DataSource
         Dim sd As New SQLControl2
@@ -395,20 +383,92 @@ Partial Public Class PayForm
     Private Sub TSDeletePayPeriod_Click(sender As Object, e As EventArgs) Handles TSDeletePayPeriod.Click, TSDeleteEmployee.Click
         Dim row As DataRow = DG1.CurrentRow.DataBoundItem.Row
         Dim sd As New SQLControl2
-        If sender Is TSDeletePayPeriod AndAlso row!lockRecord = 1 Then
+        Dim key = If(sender Is TSDeletePayPeriod, "payID", "employeeID")
+        If key = "payID" AndAlso row!lockRecord = 1 Then
             MsgBox("This pay period is locked and cannot be deleted.")
         ElseIf MsgBox("Delete the selected record?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-            If sender Is TSDeletePayPeriod Then
-                sd.Execute("DELETE FROM PayPeriod WHERE payID = @p0", row!payID)
-            Else
-                sd.Execute("DELETE FROM Employee WHERE employeeID = @p0", row!employeeID)
-            End If
+            sd.Execute("DELETE FROM " & If(key = "payID", "PayPeriod", "Employee") & " WHERE " & key & " = @p0", row(key))
             row.Table.Rows.Remove(row)
         End If
     End Sub
 
     Private Sub CompletedPayToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CompletedPayToolStripMenuItem.Click
         SplitContainer1.Panel2Collapsed = Not SplitContainer1.Panel2Collapsed
+    End Sub
+
+    Private _printRow As Integer
+    Private _formImage As Bitmap
+
+    Private Sub cmdPrintPreview_Click(sender As Object, e As EventArgs) Handles cmdPrintPreview.Click
+        Dim dlg As New PrintPreviewDialog With {.Document = PrintDocument1}
+        dlg.ShowDialog()
+    End Sub
+
+    Private Sub FrmPrintToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FrmPrintToolStripMenuItem.Click
+        Application.DoEvents()
+        _formImage = New Bitmap(Width, Height)
+        Graphics.FromImage(_formImage).CopyFromScreen(Location, Point.Empty, Size)
+        PrintDocument1.Print()
+        _formImage = Nothing
+    End Sub
+
+    ''' <summary>This prints the window's image, or else what DG1 shows, page by page.</summary>
+    Private Sub PrintDocument1_PrintPage(sender As Object, e As PrintPageEventArgs) Handles PrintDocument1.PrintPage
+        Dim y = e.MarginBounds.Top
+        Dim row = -1
+        If _formImage IsNot Nothing Then
+            e.Graphics.DrawImage(_formImage, e.MarginBounds.X, y, e.MarginBounds.Width, e.MarginBounds.Width * Height \ Width)
+            Return
+        End If
+        Do
+            Dim x = e.MarginBounds.Left
+            For Each c As DataGridViewColumn In DG1.Columns
+                If c.Visible Then
+                    e.Graphics.DrawString(If(row < 0, c.HeaderText, DG1(c.Index, row).FormattedValue), DG1.Font, Brushes.Black, x, y)
+                    x += c.Width
+                End If
+            Next
+            y += 20
+            If row >= 0 Then _printRow += 1
+            row = _printRow
+        Loop While row < DG1.NewRowIndex AndAlso y < e.MarginBounds.Bottom
+        e.HasMorePages = row < DG1.NewRowIndex
+        If Not e.HasMorePages Then _printRow = 0
+    End Sub
+
+    Private Sub cmdLimited_Click(sender As Object, e As EventArgs) Handles cmdLimited.Click, LimitedToolStripMenuItem.Click
+        For Each i In {4, 10, 13}
+            DG1.Columns(i).Visible = Not DG1.Columns(i).Visible
+        Next
+    End Sub
+
+    Private Sub cmdstealth_Click(sender As Object, e As EventArgs) Handles cmdstealth.Click, StealthToolStripMenuItem.Click
+        SplitContainer1.Visible = Not SplitContainer1.Visible
+        pnlPay.Visible = SplitContainer1.Visible
+    End Sub
+
+    ''' <summary>This edits the mySettings row in a small dialog, the licence read-only, and loads it again.</summary>
+    Private Sub SettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SettingsToolStripMenuItem.Click
+        Dim sd As New SQLControl2
+        Dim dlg As New Form With {.Text = "Settings", .Width = 1000, .Height = 150}
+        sd.getRecord("SELECT * FROM mySettings")
+        Dim table = sd.SQLDataSet.Tables(0)
+        table.Columns("license").ReadOnly = True
+        dlg.Controls.Add(New DataGridView With {.Dock = DockStyle.Fill, .DataSource = table, .AllowUserToAddRows = False})
+        dlg.Controls.Add(New Button With {.Text = "Save", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.OK})
+        If dlg.ShowDialog() = DialogResult.OK Then
+            dlg.BindingContext(table).EndCurrentEdit()
+            sd.SaveTable(table, "mySettings")
+            Form1_Load(sender, e)
+        End If
+    End Sub
+
+    Private Sub AboutToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles AboutToolStripMenuItem1.Click
+        MsgBox(My.Application.Info.Title & " " & My.Application.Info.Version.ToString)
+    End Sub
+
+    Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
+        MsgBox("The 90-day free trial has ended. Please buy a licence to go on using Payroll.")
     End Sub
 
 End Class

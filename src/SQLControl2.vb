@@ -1,7 +1,4 @@
-''' <summary>
-''' Reads and writes the payplan database that My.Settings.PayplanConnectionString names. New SQL
-''' takes its values as parameters @p0, @p1, ... in the order they are given.
-''' </summary>
+''' <summary>Reads and writes the payplan database. Values go in as parameters @p0, @p1, ... in their order.</summary>
 Public Class SQLControl2
     Public SQLDataSet As New DataSet
 
@@ -14,9 +11,7 @@ Public Class SQLControl2
 
     Public Function HasConnection() As Boolean
         Try
-            Using cn As New MySqlConnection(My.Settings.PayplanConnectionString)
-                cn.Open()
-            End Using
+            Execute("SELECT 1")
             Return True
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -37,9 +32,6 @@ Public Class SQLControl2
         End Using
     End Function
 
-    ''' <summary>
-    ''' This stores the changed, new and deleted rows of a table that was read from tableName.
-    ''' </summary>
     Public Sub SaveTable(table As DataTable, tableName As String)
         Dim da As New MySqlDataAdapter("SELECT * FROM " & tableName, My.Settings.PayplanConnectionString)
         Dim cb As New MySqlCommandBuilder(da)
@@ -61,10 +53,7 @@ Public Class SQLControl2
         _endDate = r!endDate
     End Sub
 
-    ''' <summary>
-    ''' This sets the sick and vacation days that _employeeID used this year and those still
-    ''' available: the yearly days, at most what mySettings lets accumulate, less those used.
-    ''' </summary>
+    ''' <summary>This sets _employeeID's sick and vacation days used this year and those still available.</summary>
     Public Sub doCalculations()
         getRecord("SELECT IFNULL(SUM(sickUsed),0) AS s, IFNULL(SUM(vacationUsed),0) AS v," &
             " IFNULL((SELECT LEAST(sickDays,mayAccumSick) FROM Employee, mySettings WHERE employeeID=@p0),0) AS sd," &
@@ -81,9 +70,6 @@ Public Class SQLControl2
         _payID = Execute("SELECT IFNULL(MAX(payID),0) FROM PayPeriod")
     End Sub
 
-    ''' <summary>
-    ''' This adds a PayPeriod row; the values come in the order of its columns.
-    ''' </summary>
     Public Sub AddPayPeriod(ParamArray values() As Object)
         Execute("INSERT INTO PayPeriod VALUES (@p" & String.Join(",@p", Enumerable.Range(0, values.Length)) & ")", values)
     End Sub

@@ -1,7 +1,5 @@
 Namespace My
-    ''' <summary>
-    ''' Opens PayForm. The trial's install date is recorded at the first start and read at every start.
-    ''' </summary>
+    ''' <summary>Opens PayForm; the trial's install date is recorded once and read at every start.</summary>
     Partial Friend Class MyApplication
         Protected Overrides Sub OnCreateMainForm()
             MainForm = Global.Payroll.PayForm
@@ -14,7 +12,7 @@ Namespace My
         End Sub
     End Class
 
-    <HideModuleName()> Friend Module MySettingsProperty
+    Friend Module MySettingsProperty
         Friend ReadOnly Property Settings() As MySettings
             Get
                 Return MySettings.Default
