@@ -12,7 +12,6 @@ Partial Public Class PayForm
     Private Sub InitializeComponent()
         Text = "Payroll"
         ClientSize = New Size(1200, 680)
-        ToolTip1 = New ToolTip
         DG1 = New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToDeleteRows = False}
         completedList = New ListBox With {.Dock = DockStyle.Fill}
         SplitContainer1 = New SplitContainer With {.Dock = DockStyle.Fill, .FixedPanel = FixedPanel.Panel2}
@@ -28,7 +27,6 @@ Partial Public Class PayForm
         TSDeleteEmployee = Item("Delete employee")
         TSUpdatePayPeriod = Item("Update pay periods")
         TSDeletePayPeriod = Item("Delete pay period")
-        TSLockPayPeriod = Item("Lock pay period")
         CompletedPayToolStripMenuItem = Item("Completed pay")
         PayReportToolStripMenuItem = Item("Pay report")
         TotalsToolStripMenuItem = Item("Totals")
@@ -41,7 +39,7 @@ Partial Public Class PayForm
         Dim menu As New MenuStrip
         menu.Items.AddRange({New ToolStripMenuItem("File", Nothing, TSRefreshList, FrmPrintToolStripMenuItem, SettingsToolStripMenuItem),
             New ToolStripMenuItem("Employees", Nothing, TSNewEmplyee, TSUpdateEmployee, TSDeleteEmployee),
-            New ToolStripMenuItem("Pay periods", Nothing, TSUpdatePayPeriod, TSDeletePayPeriod, TSLockPayPeriod, CompletedPayToolStripMenuItem),
+            New ToolStripMenuItem("Pay periods", Nothing, TSUpdatePayPeriod, TSDeletePayPeriod, CompletedPayToolStripMenuItem),
             New ToolStripMenuItem("Reports", Nothing, PayReportToolStripMenuItem, TotalsToolStripMenuItem, YearReportToolStripMenuItem),
             PivacyToolStripMenuItem, AboutToolStripMenuItem})
         MainMenuStrip = menu

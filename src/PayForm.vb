@@ -55,10 +55,11 @@ Partial Public Class PayForm
                 DG1.DataSource = getData.SQLDataSet.Tables(0)
 
             End If
+        Else
+            Return
         End If
 
-        ' This needs at least 18 grid columns. With fewer, the index throws, and nothing here
-        ' catches it. Only columns 0, 1, 2, 4, 10 and 13 are shown again below.
+        ' Only columns 0, 1, 2, 4, 10 and 13 are shown again below.
         For i = 0 To 17 Step 1
             DG1.Columns(i).Visible = False
 
@@ -104,10 +105,11 @@ Partial Public Class PayForm
     End Sub
 
     ''' <summary>
-    ''' This works out gross, overtime, deductions and net pay from the text boxes. CDbl throws if
+    ''' This works out gross, overtime, deductions and net pay from the text boxes. A message tells if
     ''' any box used here is not numeric.
     ''' </summary>
     Private Sub btnCalculate_Click(sender As Object, e As EventArgs) Handles btnCalculate.Click
+        On Error GoTo notNumeric
         'Check for overtime logic
         '----------------------------------------------------------------------
         If txtOverTime.Text = "0" Then
@@ -166,7 +168,10 @@ Partial Public Class PayForm
         ' Saving is enabled only by a calculation and turned off again after each save, so each
         ' calculation allows one save.
         cmdSavePeriod.Enabled = True
-
+        Return
+notNumeric:
+        cmdSavePeriod.Enabled = False
+        MsgBox(Err.Description)
     End Sub
 
     Public Sub RefreshDG1() Handles TSRefreshList.Click, cmdRefresh.Click
@@ -255,12 +260,10 @@ Partial Public Class PayForm
             End If
             _checkNumber = txtCheckNumber.Text
 
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Return
         End Try
-        ' A failed conversion in the Try above skips the assignments after it, and those fields
-        ' keep their earlier values when AddPayPeriod runs. The dates are set out here, so they
-        ' are always current.
         _fromDate = DTP1.Value
         _toDate = DTP2.Value
 
@@ -314,7 +317,6 @@ Partial Public Class PayForm
         DTP2.Value = DTP1.Value.AddDays(13)
     End Sub
 
-    ''' <summary>This fills the pay boxes from the employee in the grid's current row.</summary>
     Private Sub DG1_CurrentCellChanged(sender As Object, e As EventArgs) Handles DG1.CurrentCellChanged
         If _showPayHx OrElse DG1.CurrentRow Is Nothing OrElse Not IsNumeric(DG1.CurrentRow.Cells(0).Value) Then Return
         Dim r = DG1.CurrentRow.Cells
@@ -447,7 +449,7 @@ Partial Public Class PayForm
         pnlPay.Visible = SplitContainer1.Visible
     End Sub
 
-    ''' <summary>This edits the mySettings row in a small dialog, the licence read-only, and loads it again.</summary>
+    ''' <summary>This edits the mySettings row, the licence read-only, and loads it again.</summary>
     Private Sub SettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SettingsToolStripMenuItem.Click
         Dim sd As New SQLControl2
         Dim dlg As New Form With {.Text = "Settings", .Width = 1000, .Height = 150}

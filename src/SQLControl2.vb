@@ -49,11 +49,10 @@ Public Class SQLControl2
         _mayAccumSick = r!mayAccumSick
         _mayAccumVacation = r!mayAccumVacation
         _licenseKey = r!license
-        _compTime = r!compTime
         _endDate = r!endDate
     End Sub
 
-    ''' <summary>This sets _employeeID's sick and vacation days used this year and those still available.</summary>
+    ''' <summary>This sets _employeeID's leave days used this year and those still available.</summary>
     Public Sub doCalculations()
         getRecord("SELECT IFNULL(SUM(sickUsed),0) AS s, IFNULL(SUM(vacationUsed),0) AS v," &
             " IFNULL((SELECT LEAST(sickDays,mayAccumSick) FROM Employee, mySettings WHERE employeeID=@p0),0) AS sd," &

@@ -20,7 +20,7 @@ Public Class PayFormTests
         Return f.DG1.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(column).Value).ToArray()
     End Function
 
-    ' Closes the next dialog with this result, after the edit where one is given.
+    ' Closes the next dialog with this result, after any edit.
     Private Sub Answer(result As DialogResult, Optional edit As Action(Of Form) = Nothing)
         Dim t As New Timer With {.Interval = 300, .Enabled = True}
         AddHandler t.Tick, Sub()
@@ -49,6 +49,10 @@ Public Class PayFormTests
             g.Show()
             Assert.True(g.PictureBox1.Visible)
         End Using
+        Global.Payroll.My.MySettings.Default("PayplanConnectionString") = ""
+        Answer(DialogResult.OK)
+        AddHandler Application.ThreadException, Sub(s, e) Throw e.Exception
+        Call New PayForm().Show()
     End Sub
 
     <Fact> Sub SelectFillsPayAndLeaveBoxes()
@@ -69,6 +73,9 @@ Public Class PayFormTests
 
     <Fact> Sub CalculateWorksOutPay()
         f.btnCalculate.PerformClick()
+        f.txtHoursWorked.Text = "x"
+        Answer(DialogResult.OK)
+        f.btnCalculate.PerformClick()
         Assert.False(f.cmdSavePeriod.Enabled)
         f.txtHoursWorked.Text = "80"
         f.txtOverTime.Text = "2"
@@ -83,6 +90,10 @@ Public Class PayFormTests
         sd.Execute("INSERT INTO PayPeriod (payID) VALUES (5)")
         f.txtHoursWorked.Text = "80"
         f.btnCalculate.PerformClick()
+        f.txtZIP.Text = ""
+        Answer(DialogResult.OK)
+        f.cmdSavePeriod.PerformClick()
+        f.txtZIP.Text = "1"
         f.cmdSavePeriod.PerformClick()
         Assert.Equal("1600.00", sd.Execute("SELECT grossPay FROM PayPeriod WHERE payID = 6"))
         Assert.Equal(f.DTP2.Value.Date, sd.Execute("SELECT endDate FROM mySettings"))
