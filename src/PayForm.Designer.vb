@@ -33,7 +33,7 @@ Partial Public Class PayForm
         YearReportToolStripMenuItem = Item("Year report")
         LimitedToolStripMenuItem = Item("Limited")
         StealthToolStripMenuItem = Item("Stealth")
-        PivacyToolStripMenuItem = New ToolStripMenuItem("Privacy", Nothing, LimitedToolStripMenuItem, StealthToolStripMenuItem)
+        PrivacyToolStripMenuItem = New ToolStripMenuItem("Privacy", Nothing, LimitedToolStripMenuItem, StealthToolStripMenuItem)
         AboutToolStripMenuItem1 = Item("About")
         AboutToolStripMenuItem = New ToolStripMenuItem("Help", Nothing, AboutToolStripMenuItem1)
         Dim menu As New MenuStrip
@@ -41,7 +41,7 @@ Partial Public Class PayForm
             New ToolStripMenuItem("Employees", Nothing, TSNewEmplyee, TSUpdateEmployee, TSDeleteEmployee),
             New ToolStripMenuItem("Pay periods", Nothing, TSUpdatePayPeriod, TSDeletePayPeriod, CompletedPayToolStripMenuItem),
             New ToolStripMenuItem("Reports", Nothing, PayReportToolStripMenuItem, TotalsToolStripMenuItem, YearReportToolStripMenuItem),
-            PivacyToolStripMenuItem, AboutToolStripMenuItem})
+            PrivacyToolStripMenuItem, AboutToolStripMenuItem})
         MainMenuStrip = menu
 
         Label23 = NewLabel("From")

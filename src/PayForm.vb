@@ -26,7 +26,7 @@ Partial Public Class PayForm
     Friend WithEvents lblFrom As System.Windows.Forms.Label
     Friend WithEvents txtCheckNumber As System.Windows.Forms.TextBox
     Friend WithEvents lblChkNumber As System.Windows.Forms.Label
-    Friend WithEvents PivacyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PrivacyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LimitedToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StealthToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents cmdLimited As System.Windows.Forms.Button
