@@ -360,9 +360,9 @@ notNumeric:
     End Sub
 
     Private Sub TotalsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TotalsToolStripMenuItem.Click, YearReportToolStripMenuItem.Click
-        Dim year = sender Is YearReportToolStripMenuItem
-        Dim fromDate = If(year, New Date(DTPTo.Value.Year, 1, 1), DTPFrom.Value.Date)
-        Dim toDate = If(year, New Date(DTPTo.Value.Year, 12, 31), DTPTo.Value.Date)
+        Dim wholeYear = sender Is YearReportToolStripMenuItem
+        Dim fromDate = If(wholeYear, New Date(DTPTo.Value.Year, 1, 1), DTPFrom.Value.Date)
+        Dim toDate = If(wholeYear, New Date(DTPTo.Value.Year, 12, 31), DTPTo.Value.Date)
         ShowPayHx("Totals from " & fromDate.ToShortDateString & " to " & toDate.ToShortDateString, "SELECT employeeID, firstName, lastName, SUM(hoursWorked)," &
             " SUM(grossPay), SUM(stateTax), SUM(PayPeriod.witholdingTax), SUM(ssTax), SUM(medicare), SUM(insurance), SUM(netPay) FROM PayPeriod" &
             " JOIN Employee USING (employeeID) WHERE fromDate >= @p0 AND toDate <= @p1 GROUP BY employeeID", fromDate, toDate)

@@ -1,4 +1,4 @@
-''' <summary>Reads and writes the payplan database. Values go in as parameters @p0, @p1, ... in their order.</summary>
+''' <summary>Reads and writes the payplan database. Values go in as parameters @p0, @p1, ...</summary>
 Public Class SQLControl2
     Public SQLDataSet As New DataSet
 

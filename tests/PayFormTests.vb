@@ -31,7 +31,7 @@ Public Class PayFormTests
         End Sub
     End Sub
 
-    ' Three pay periods: two from 11/22 to 12/5/2026, the second of them locked, and one in January.
+    ' Three pay periods: two from 11/22 to 12/5/2026, the second locked, and one in January.
     Private Sub ShowPayReport()
         sd.Execute("INSERT INTO PayPeriod (payID, employeeID, fromDate, toDate, grossPay, lockRecord) VALUES" &
             " (1, 1, '2026-11-22', '2026-12-05', 1600, 0), (2, 2, '2026-11-22', '2026-12-05', 1000, 1), (3, 1, '2026-01-04', '2026-01-17', 200, 0)")
